@@ -21,9 +21,7 @@ Public Class LeaveTypesTests
 
     <Fact>
     Public Sub EditAndDeleteNeedTheirPermissions()
-        Dim Viewer As String = Unique("viewer")
-        Scalar("INSERT INTO users (username, permissions) VALUES (@p0, 'ViewLeaveTypes')", Viewer)
-        Dim Body As String = Site.SignIn(Viewer).Open(Page).Body
+        Dim Body As String = Site.SignIn(AddUser("ViewLeaveTypes")).Open(Page).Body
         Assert.Contains("<table id=""Dg_List""", Body)
         Assert.DoesNotContain(">Edit</a>", Body)
         Assert.DoesNotContain(">Delete</a>", Body)
@@ -33,9 +31,7 @@ Public Class LeaveTypesTests
     <Fact>
     Public Sub PagesRedirectWhenNotSignedInOrNotPermitted()
         Assert.EndsWith("/LogOut.aspx", New Site().Open(Page, False).Location)
-        Dim Nobody As String = Unique("nobody")
-        Scalar("INSERT INTO users (username) VALUES (@p0)", Nobody)
-        Assert.EndsWith("/UserPermissions.aspx", Site.SignIn(Nobody).Open(Page, False).Location)
+        Assert.EndsWith("/UserPermissions.aspx", Site.SignIn(AddUser("")).Open(Page, False).Location)
     End Sub
 
     <Fact>

@@ -28,9 +28,7 @@ Public Class PayrollTests
     <Fact>
     Public Sub AUserWithALocationFilterMayNotDeleteAndSeesOnlyWhatThePermissionsAllow()
         Dim Id As Integer = AddPayComponent(Unique("P"), "Earning")
-        Dim User As String = Unique("local")
-        Scalar("INSERT INTO users (username, location, permissions) VALUES (@p0, '1', 'ViewPayComponents,DeletePayComponents')", User)
-        Dim Local As Site = Site.SignIn(User)
+        Dim Local As Site = Site.SignIn(AddUser("ViewPayComponents,DeletePayComponents", "1"))
         Dim Answer As Answer = Local.Submit("/Payroll/PayComponents.aspx", "Dg_List", "Delete", "Hdn_Id=" & Id)
         Assert.Contains("No Permission.", Answer.Body)
         Assert.Equal(1L, Scalar("SELECT count(*) FROM paycomponents WHERE id = @p0", Id))
@@ -96,9 +94,7 @@ Public Class PayrollTests
         Dim PayslipId, CycleId As Integer
         Dim Page As String = PayslipPage(PayslipId, CycleId, AddPayComponent(Unique("E"), "Earning"), AddPayComponent(Unique("D"), "Deduction"))
         Assert.Contains(">Edit</a>", Site.SignIn("admin").Open(Page).Body)
-        Dim User As String = Unique("clerk")
-        Scalar("INSERT INTO users (username, permissions) VALUES (@p0, 'ViewPayComponents')", User)
-        Assert.DoesNotContain(">Edit</a>", Site.SignIn(User).Open(Page).Body)
+        Assert.DoesNotContain(">Edit</a>", Site.SignIn(AddUser("ViewPayComponents")).Open(Page).Body)
         Scalar("UPDATE paycycles SET status = 'Freezed' WHERE id = @p0", CycleId)
         Assert.DoesNotContain(">Edit</a>", Site.SignIn("admin").Open(Page).Body)
     End Sub

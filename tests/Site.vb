@@ -99,6 +99,13 @@ Public Module Db
         End Using
     End Function
 
+    ' Adds a user with these permissions (comma separated) and location filter; gives the user's name.
+    Public Function AddUser(ByVal Permissions As String, Optional ByVal Location As String = "") As String
+        Dim Name As String = Unique("user")
+        Scalar("INSERT INTO users (username, permissions, location) VALUES (@p0, @p1, @p2)", Name, Permissions, Location)
+        Return Name
+    End Function
+
     ' A name no earlier run has used.
     Public Function Unique(ByVal Prefix As String) As String
         Return Prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
