@@ -120,7 +120,7 @@ Public Class ess_Dashboard
                         absent = absent + 1
                     End If
                 End If
-                If dr("LateBy") = "0" And dr("LateBy") = "0" Then
+                If dr("LateBy") = "0" And dr("EarlyBy") = "0" Then
                     ImgSal = ""
                 Else
                     lateOrEarly = lateOrEarly + 1
