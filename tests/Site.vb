@@ -23,6 +23,12 @@ Public Class Site
         Return Browser
     End Function
 
+    Public ReadOnly Property SessionId As String
+        Get
+            Return Cookies.GetCookies(New Uri(Root))("ASP.NET_SessionId").Value
+        End Get
+    End Property
+
     ' GET, following redirects unless Follow is False.
     Public Function Open(ByVal Path As String, Optional ByVal Follow As Boolean = True) As Answer
         Return Send(Path, Nothing, Follow)

@@ -2,11 +2,11 @@ Imports eBioServerLibrary.Data.Common
 
 Namespace Manage
     Public Class PayCycleManagement
-        ' FinalTable: one row, a column per pay component id holding "final|remarks" (DBNull where the payslip has none),
+        ' FinalTable: one row, a column per pay component id holding "final|remarks" (DBNull where the payslip has none, or a zero without remarks),
         ' with GrossSalary and NetSalary; OriginalTable: one row of the original values; Status: the pay cycle's status.
         Public Shared Sub GetPayslipDetailsbyId(ByVal PayslipId As String, ByVal PayCycleId As String, ByVal FinalTable As DataTable, ByVal OriginalTable As DataTable, ByRef Status As String, ByVal Err As ErrorObj)
             Try
-                Dim Values As DataTable = Db.Fill(New DataTable, "SELECT p.id, c.originalvalue, c.finalvalue || '|' || COALESCE(c.remarks, '') AS final FROM paycomponents p " &
+                Dim Values As DataTable = Db.Fill(New DataTable, "SELECT p.id, c.originalvalue, CASE WHEN c.finalvalue <> 0 OR c.remarks <> '' THEN c.finalvalue || '|' || COALESCE(c.remarks, '') END AS final FROM paycomponents p " &
                                                   "LEFT JOIN payslipcomponents c ON c.paycomponentid = p.id AND c.payslipid = @p0", CInt(PayslipId))
                 Dim Payslip As DataTable = Db.Fill(New DataTable, "SELECT s.grosssalary, s.netsalary, y.status FROM payslips s JOIN paycycles y ON y.id = s.paycycleid WHERE s.id = @p0 AND y.id = @p1", CInt(PayslipId), CInt(PayCycleId))
                 Dim Finals As New List(Of Object), Originals As New List(Of Object)
