@@ -6,7 +6,6 @@ set -euo pipefail
 cd "$(dirname "$0")"
 root=$(pwd)
 run=/tmp/ebio-site
-export MONO_IOMAP=all
 
 missing=""
 command -v mono >/dev/null || missing="$missing mono-devel"
