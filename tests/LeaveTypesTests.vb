@@ -21,6 +21,7 @@ Public Class LeaveTypesTests
 
     <Fact>
     Public Sub EditAndDeleteNeedTheirPermissions()
+        Scalar("INSERT INTO leavetypes (code, name) VALUES (@p0, 'Any')", Unique("T"))
         Dim Body As String = Site.SignIn(AddUser("ViewLeaveTypes")).Open(Page).Body
         Assert.Contains("<table id=""Dg_List""", Body)
         Assert.DoesNotContain(">Edit</a>", Body)
