@@ -11,12 +11,13 @@ missing=""
 command -v mono >/dev/null || missing="$missing mono-devel"
 command -v fastcgi-mono-server4 >/dev/null || missing="$missing mono-fastcgi-server4"
 command -v nginx >/dev/null || missing="$missing nginx-light"
-[ -d /usr/lib/postgresql ] || missing="$missing postgresql"
+[ -x /etc/init.d/postgresql ] || missing="$missing postgresql"
 if [ -n "$missing" ]; then
   apt-get update
   DEBIAN_FRONTEND=noninteractive apt-get install -y $missing
 fi
 
+[ -n "$(pg_lsclusters -h)" ] || pg_createcluster "$(ls /usr/lib/postgresql | sort -V | tail -n 1)" main >/dev/null
 service postgresql start >/dev/null
 for i in $(seq 30); do su postgres -c "psql -tAc 'SELECT 1'" >/dev/null 2>&1 && break; sleep 1; done
 if [ "$(su postgres -c "psql -tAc \"SELECT 1 FROM pg_roles WHERE rolname = 'ebio'\"")" != 1 ]; then
