@@ -28,12 +28,6 @@ if [ "$(su postgres -c "psql -tAc \"SELECT 1 FROM pg_database WHERE datname = 'e
   PGPASSWORD=ebio psql -h 127.0.0.1 -U ebio -d ebio -v ON_ERROR_STOP=1 -q -f App_Data/schema.sql
 fi
 
-vb=/usr/lib/mono/gac/Microsoft.VisualBasic/10.0.0.0__b03f5f7f11d50a3a
-if [ ! -f "$vb/Microsoft.VisualBasic.dll" ]; then
-  core=$(ls "$(dirname "$(readlink -f "$(command -v dotnet)")")"/shared/Microsoft.NETCore.App/*/Microsoft.VisualBasic.Core.dll | sort -V | tail -n 1)
-  mkdir -p "$vb"
-  dotnet run --project stubs/VisualBasicRuntime -v q -- "$core" "$vb/Microsoft.VisualBasic.dll"
-fi
 dotnet build App.vbproj -nologo -v q
 
 mkdir -p "$run"
