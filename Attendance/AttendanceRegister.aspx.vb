@@ -21,6 +21,7 @@ Partial Public Class Attendance_AttendanceRegister
             Response.Redirect("~/LogOut.aspx")
 
         End If
+        CheckPermission()
         Try
             If Request.Form(hidSourceID.UniqueID) <> "" Then
                 Exit Sub
@@ -28,8 +29,6 @@ Partial Public Class Attendance_AttendanceRegister
         Catch ex As Exception
 
         End Try
-
-        CheckPermission()
 
         If Not IsPostBack Then
 
@@ -162,6 +161,7 @@ Partial Public Class Attendance_AttendanceRegister
 
         StrAttendanceFromDate = ddlYears.SelectedValue & "-" & ddlMonths.SelectedValue & "-" & ddlDays.SelectedValue
         StrAttendanceToDate = ddlYears.SelectedValue & "-" & ddlMonths.SelectedValue & "-" & ddlDays.SelectedValue
+        If Not IsDate(StrAttendanceFromDate) Then Exit Sub
 
 
 
@@ -229,6 +229,10 @@ Partial Public Class Attendance_AttendanceRegister
 
         IsEdit = "Updated"
 
+        If Not CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).PermissionList.Contains("EditAttendanceRegister") OrElse Not eBioServerLibrary.Manage.EmployeeManagement.IsEmployeeInLocations(EmployeeId, CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).Location) Then
+            CType(e.Record, Hashtable)("Error") = "No Permission."
+            Exit Sub
+        End If
         eBioServerLibrary.Manage.AttendanceManagement.UpdateAttendanceRegister(ddlYears.SelectedValue & "-" & ddlMonths.SelectedValue & "-" & ddlDays.SelectedValue, EmployeeId, txt_ApprovedDuration.Text, txt_ApprovedOverTime.Text, objErrObj)
         If Not objErrObj.Message = "" Then
             CType(e.Record, Hashtable)("Error") = CStr(objErrObj.Message)

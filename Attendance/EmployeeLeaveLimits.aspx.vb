@@ -10,19 +10,20 @@ Partial Class Attendance_EmployeeLeaveLimits
     Inherits System.Web.UI.Page
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        If IsPostBack Then
-            PopulateDatagrid()
-        Else
-            If Not Session("AuthToken") Is Nothing AndAlso Not Request.Cookies("AuthToken") Is Nothing Then
+        If Not Session("AuthToken") Is Nothing AndAlso Not Request.Cookies("AuthToken") Is Nothing Then
 
-                If Not Session("AuthToken").ToString.Equals(Request.Cookies("AuthToken").Value) Then
-
-                    Response.Redirect("~/LogOut.aspx")
-                End If
-            Else
+            If Not Session("AuthToken").ToString.Equals(Request.Cookies("AuthToken").Value) Then
 
                 Response.Redirect("~/LogOut.aspx")
             End If
+        Else
+
+            Response.Redirect("~/LogOut.aspx")
+        End If
+        If IsPostBack Then
+            CheckPermission()
+            PopulateDatagrid()
+        Else
             If Not CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).PermissionList.Contains("LeaveLimits") Then
                 Response.Redirect("~/UserPermissions.aspx")
             Else
@@ -35,7 +36,7 @@ Partial Class Attendance_EmployeeLeaveLimits
 
                 ddlYears.Items.Add(New ListItem((selectedYear + 1).ToString, (selectedYear + 1).ToString))
                 ddlYears.Items.Add(New ListItem((selectedYear + 2).ToString, (selectedYear + 2).ToString))
-                If Not Request.QueryString("Year") Is Nothing Then
+                If Not ddlYears.Items.FindByValue(Request.QueryString("Year")) Is Nothing Then
                     selectedYear = Request.QueryString("Year")
                 End If
                 ddlYears.SelectedValue = selectedYear
@@ -109,7 +110,9 @@ Partial Class Attendance_EmployeeLeaveLimits
         tmp.AllowedLimit = txt_AllowedLimit.Text.Replace("'", "")
         tmp.Year = ddlYears.SelectedValue
         msg = "Updated"
-        If tmp.AllowedLimit.Contains(".") AndAlso tmp.AllowedLimit.Split(".")(1) <> "5" Then
+        If Not CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).PermissionList.Contains("EditLeaveLimits") OrElse Not Manage.EmployeeManagement.IsEmployeeInLocations(EmployeeId, CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).Location) Then
+            e.Record("Error") = "No Permission."
+        ElseIf tmp.AllowedLimit.Contains(".") AndAlso tmp.AllowedLimit.Split(".")(1) <> "5" Then
             e.Record("Error") = "Invalid Leave Limit Value"
         Else
 

@@ -81,6 +81,7 @@ Partial Class Attendance_LeaveTypes
             End If
 
         End If
+        lblError.Text = myError.Message
 
     End Sub
 
@@ -100,6 +101,10 @@ Partial Class Attendance_LeaveTypes
         If tmp.Id = 0 Then
             msg = "Added"
         End If
+        If Not CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).PermissionList.Contains("EditLeaveTypes") Then
+            e.Record("Error") = "No Permission."
+            Exit Sub
+        End If
         Manage.LeaveTypeManagement.AddUpdateLeaveType(tmp, myError)
 
         If myError.Message <> "" Then
@@ -114,6 +119,10 @@ Partial Class Attendance_LeaveTypes
         Dim Id As Integer
 
         Id = Hdn_Id.Value
+        If Not CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).PermissionList.Contains("DeleteLeaveTypes") Then
+            e.Record("Error") = "No Permission."
+            Exit Sub
+        End If
         Manage.LeaveTypeManagement.DeleteLeaveType(Id, myError)
 
         If myError.Message <> "" Then

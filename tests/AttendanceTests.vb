@@ -37,6 +37,8 @@ Public Class AttendanceTests
 
         Answer = Admin.Post(Page, Admin.Open(Page).Body, "", "", False, "ddlDays=31", "ddlMonths=02", "hidSourceID=btlReset", "btlReset=Go")
         Assert.Contains("Invalid Attendance Date", Answer.Body)
+        ' Without the script that fills hidSourceID, the register itself must not fail on the impossible day.
+        Assert.Contains("Invalid Attendance Date", Admin.Post(Page, Admin.Open(Page).Body, "", "", False, "ddlDays=31", "ddlMonths=02", "btlReset=Go").Body)
         Answer = Admin.Post(Page, Admin.Open(Page).Body, "", "", False, "ddlDays=05", "hidSourceID=btlReset", "btlReset=Go")
         Assert.EndsWith("/Attendance/LoadingPage.aspx?Page=AttendanceRegister.aspx{Location[" & Location & "}Year[2025}Month[03}Day[05", Answer.Location)
         Assert.Contains("url=AttendanceRegister.aspx?Location=" & Location & "&amp;Year=2025&amp;Month=03&amp;Day=05", Admin.Open(Answer.Location).Body)
@@ -46,9 +48,10 @@ Public Class AttendanceTests
     Public Sub TheRegisterKeepsToTheUsersLocationsAndPermissions()
         Dim Shift As String = Nothing, Mine As Integer = AddLocation(Shift), Other As Integer = AddLocation(Shift)
         Dim MyCode As String = Unique("E"), OtherCode As String = Unique("E")
-        AddEmployee(Mine, Shift, MyCode, False, False)
-        AddEmployee(Other, Shift, OtherCode, False, False)
-        Dim Body As String = Site.SignIn(AddUser("ViewAttendanceRegister", CStr(Mine))).Open("/Attendance/AttendanceRegister.aspx?Location=0&Year=2025&Month=03&Day=04").Body
+        Dim MyId As Integer = AddEmployee(Mine, Shift, MyCode, False, False), OtherId As Integer = AddEmployee(Other, Shift, OtherCode, False, False)
+        Dim Page As String = "/Attendance/AttendanceRegister.aspx?Location=0&Year=2025&Month=03&Day=04"
+        Dim Viewer As Site = Site.SignIn(AddUser("ViewAttendanceRegister", CStr(Mine)))
+        Dim Body As String = Viewer.Open(Page).Body
         Dim Locations As String = Regex.Match(Body, "<select name=""drpLocation"".*?</select>", RegexOptions.Singleline).Value
         Assert.Contains("<option selected=""selected"" value=""0"">-- All Locations --</option>", Locations)
         Assert.Contains("value=""" & Mine & """", Locations)
@@ -56,6 +59,12 @@ Public Class AttendanceTests
         Assert.Contains("<td>" & MyCode & "</td>", Body)
         Assert.DoesNotContain(OtherCode, Body)
         Assert.DoesNotContain(">Edit</a>", Body)
+        ' Approving needs EditAttendanceRegister and an employee of the user's locations; a posted hidSourceID skips no check.
+        Assert.Contains("No Permission.", Viewer.Submit(Page, "Dg_Employee", "Update", "Hdn_EmployeeId=" & MyId, "txt_ApprovedDuration=480").Body)
+        Dim Editor As Site = Site.SignIn(AddUser("ViewAttendanceRegister,EditAttendanceRegister", CStr(Mine)))
+        Assert.Contains("No Permission.", Editor.Submit(Page, "Dg_Employee", "Update", "Hdn_EmployeeId=" & OtherId, "txt_ApprovedDuration=480").Body)
+        Assert.EndsWith("/UserPermissions.aspx", Site.SignIn(AddUser("EditAttendanceRegister")).Post(Page, Body, "Dg_Employee", "Update", False, "hidSourceID=btlReset", "Hdn_EmployeeId=" & MyId).Location)
+        Assert.Equal(0L, Scalar("SELECT count(*) FROM attendanceregister WHERE employeeid IN (@p0, @p1)", MyId, OtherId))
         Assert.EndsWith("/UserPermissions.aspx", Site.SignIn(AddUser("")).Open("/Attendance/AttendanceRegister.aspx", False).Location)
     End Sub
 
@@ -80,6 +89,12 @@ Public Class AttendanceTests
         Assert.EndsWith("&Year=2026", Answer.Location)
         Assert.Contains("<td>" & LeaveCode & "</td><td>Earned</td><td>12</td><td>12</td>", Admin.Open(Answer.Location).Body)
         Assert.EndsWith("/UserPermissions.aspx", Site.SignIn(AddUser("")).Open(Page, False).Location)
+        ' Saving needs EditLeaveLimits, LeaveLimits on the postback too, and an employee of the user's locations.
+        Dim Save() As String = {"Hdn_Id=0", "Hdn_LeaveTypeId=" & LeaveTypeId, "txt_AllowedLimit=2"}
+        Assert.Contains("No Permission.", Site.SignIn(AddUser("LeaveLimits")).Submit(Page, "Dg_Employee", "Update", Save).Body)
+        Assert.Contains("No Permission.", Site.SignIn(AddUser("LeaveLimits,EditLeaveLimits", CStr(AddLocation(Shift)))).Submit(Page, "Dg_Employee", "Update", Save).Body)
+        Assert.EndsWith("/UserPermissions.aspx", Site.SignIn(AddUser("EditLeaveLimits")).Post(Page, Admin.Open(Page).Body, "Dg_Employee", "Update", False, Save).Location)
+        Assert.Equal(4.5D, Scalar("SELECT allowedlimit FROM employeeleavelimits WHERE employeeid = @p0", Id))
     End Sub
 
     ' The rows that CalculateAttendance gives for March 2025 (the 1st is a Saturday), as the register computes them.

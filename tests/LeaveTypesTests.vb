@@ -21,11 +21,15 @@ Public Class LeaveTypesTests
 
     <Fact>
     Public Sub EditAndDeleteNeedTheirPermissions()
-        Scalar("INSERT INTO leavetypes (code, name) VALUES (@p0, 'Any')", Unique("T"))
-        Dim Body As String = Site.SignIn(AddUser("ViewLeaveTypes")).Open(Page).Body
+        Dim Id As Integer = CInt(Scalar("INSERT INTO leavetypes (code, name) VALUES (@p0, 'Any') RETURNING id", Unique("T")))
+        Dim Viewer As Site = Site.SignIn(AddUser("ViewLeaveTypes"))
+        Dim Body As String = Viewer.Open(Page).Body
         Assert.Contains("<table id=""Dg_List""", Body)
         Assert.DoesNotContain(">Edit</a>", Body)
         Assert.DoesNotContain(">Delete</a>", Body)
+        Assert.Contains("No Permission.", Viewer.Submit(Page, "Dg_List", "Delete", "Hdn_Id=" & Id).Body)
+        Assert.Contains("No Permission.", Viewer.Submit(Page, "Dg_List", "Update", "Hdn_Id=" & Id, "txt_Code=X", "txt_Name=Renamed").Body)
+        Assert.Equal("Any", Scalar("SELECT name FROM leavetypes WHERE id = @p0", Id))
         Assert.Contains(">Delete</a>", Site.SignIn("admin").Open(Page).Body)
     End Sub
 

@@ -13,6 +13,15 @@ Namespace Manage
             End Try
         End Sub
 
+        ' Whether the employee works at a location that the user's location filter allows ("" allows every location).
+        Public Shared Function IsEmployeeInLocations(ByVal EmployeeId As String, ByVal LocationFilter As String) As Boolean
+            Try
+                Return Db.Fill(New DataTable, "SELECT id FROM employees WHERE id = @p0 AND (@p1 = '' OR locationid = ANY (string_to_array(@p1, ',')::int[]))", CInt(EmployeeId), LocationFilter).Rows.Count > 0
+            Catch ex As Exception
+                Return False
+            End Try
+        End Function
+
         Public Shared Sub UpdateEmployeeLeaveLimit(ByVal Limit As EmployeeLeaveLimit, ByVal Err As ErrorObj)
             Try
                 Db.Execute("INSERT INTO employeeleavelimits (employeeid, leavetypeid, year, allowedlimit) VALUES (@p0, @p1, @p2, @p3) " &
