@@ -74,7 +74,7 @@ Partial Class Payroll_PayComponents
         eBioServerLibrary.Manage.PayComponentManagement.GetPayComponents(LocationsTable, ErrorObj, " asc")
 
         If ErrorObj.Message <> "" Then
-
+            lblError.Text = ErrorObj.Message
         Else
             Dg_List.DataSource = LocationsTable
             Dg_List.DataBind()
@@ -100,6 +100,10 @@ Partial Class Payroll_PayComponents
         If PayComponent.Id = 0 Then
             Msg = "Added"
         End If
+        If Not CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).PermissionList.Contains("EditPayComponents") Then
+            e.Record("Error") = "No Permission."
+            Exit Sub
+        End If
 
         eBioServerLibrary.Manage.PayComponentManagement.AddUpdatePayComponents(PayComponent, ErrorObj)
 
@@ -115,7 +119,7 @@ Partial Class Payroll_PayComponents
         Dim ErrorObj As New eBioServerLibrary.Data.Common.ErrorObj
         Dim PayComponentId As Integer = CInt(Hdn_Id.Value)
 
-        If CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).Location <> "" Then
+        If CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).Location <> "" OrElse Not CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).PermissionList.Contains("DeletePayComponents") Then
             e.Record("Error") = "No Permission."
         Else
             '   Delete Pay Component

@@ -47,7 +47,7 @@ Partial Class Payroll_PayslipComponets
 
 
                 row("FinalValue") = "0"
-                NewValues = IIf(IsDBNull(dtEffectiveComp.Rows(0)(row("Id").ToString)), "0", dtEffectiveComp.Rows(0)(row("Id").ToString)).ToString.Split("|")
+                If dtEffectiveComp.Rows.Count > 0 Then NewValues = IIf(IsDBNull(dtEffectiveComp.Rows(0)(row("Id").ToString)), "0", dtEffectiveComp.Rows(0)(row("Id").ToString)).ToString.Split("|")
                 Try
                     row("FinalValue") = NewValues(0)
                     row("Remarks") = NewValues(1)
@@ -127,7 +127,13 @@ Partial Class Payroll_PayslipComponets
 
         End Try
         Dim LinkedSubCompanyLocationId As String = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "Id")
-
+        Dim LinkedSubCompanyId As String = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "PayCycleId")
+        Dim PayCycleStatus = ""
+        eBioServerLibrary.Manage.PayCycleManagement.GetPayslipDetailsbyId(LinkedSubCompanyLocationId, LinkedSubCompanyId, New DataTable, New DataTable, PayCycleStatus, New eBioServerLibrary.Data.Common.ErrorObj)
+        If PayCycleStatus = "Freezed" OrElse Not CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).PermissionList.Contains("EditPayslips") Then
+            e.Record("Error") = "No Permission."
+            Return
+        End If
 
         ErrorMessage = eBioServerLibrary.Manage.PayCycleManagement.UpdatePayslipComponent(LinkedSubCompanyLocationId, Id, FinalValue, remarks)
 

@@ -28,7 +28,7 @@ Partial Class Payroll_SalaryStructureComponents
 
         '   Update 'empty' Value column of 'PayComponent' with actual values of Salary structure.
         For Each Row As Object In PayComponentsTable.Rows
-            Row("Value") = SalaryComponentsTable.Rows(0)(Row("Id").ToString)
+            If SalaryComponentsTable.Rows.Count > 0 Then Row("Value") = SalaryComponentsTable.Rows(0)(Row("Id").ToString)
         Next
 
         If ErrorObj.Message <> "" Then
@@ -55,7 +55,11 @@ Partial Class Payroll_SalaryStructureComponents
         End If
         eBioServerLibrary.Manage.SalaryStructureManagement.UpdateSalaryStructureComponent(StructureId, Hdn_Id.Value, txt_Value.Text, ErrorObj)
 
-        e.Record("Error") = "Updated Successfully. "
+        If ErrorObj.Message <> "" Then
+            e.Record("Error") = ErrorObj.Message
+        Else
+            e.Record("Error") = "Updated Successfully. "
+        End If
     End Sub
 
 End Class

@@ -34,6 +34,11 @@ Public Class PayrollTests
         Assert.Equal(1L, Scalar("SELECT count(*) FROM paycomponents WHERE id = @p0", Id))
         Assert.DoesNotContain(">Edit</a>", Answer.Body)
         Assert.Contains(">Delete</a>", Answer.Body)
+        ' Without DeletePayComponents or EditPayComponents the posted commands are refused as well.
+        Dim Viewer As Site = Site.SignIn(AddUser("ViewPayComponents"))
+        Assert.Contains("No Permission.", Viewer.Submit("/Payroll/PayComponents.aspx", "Dg_List", "Delete", "Hdn_Id=" & Id).Body)
+        Assert.Contains("No Permission.", Viewer.Submit("/Payroll/PayComponents.aspx", "Dg_List", "Update", "Hdn_Id=" & Id, "txt_Name=Renamed", "txt_SortOrder=1").Body)
+        Assert.Equal(1L, Scalar("SELECT count(*) FROM paycomponents WHERE id = @p0 AND sortorder = 100", Id))
     End Sub
 
     <Fact>
@@ -55,6 +60,13 @@ Public Class PayrollTests
 
         Answer = Admin.Post(Page, Admin.Open(Page).Body, "", "", False, "btnBack=Back")
         Assert.EndsWith("/Payroll/SalaryStructures.aspx?Location=7&Year=2026", Answer.Location)
+
+        ' An update that fails (the structure is gone) says so, and a link without the structure's Id still opens.
+        Scalar("DELETE FROM salarystructures WHERE id = @p0", StructureId)
+        Answer = Admin.Submit(Page, "Dg_List", "Update", "Hdn_Id=" & ComponentId, "txt_Value=100")
+        Assert.DoesNotContain("Updated Successfully.", Answer.Body)
+        Assert.Contains("foreign key", Answer.Body)
+        Assert.Equal(200, Admin.Open("/Payroll/SalaryStructureComponents.aspx?Id=" & URLEncodeDecode.Encode("Location=7&Year=2026")).Status)
     End Sub
 
     Private Shared Function PayslipPage(ByRef PayslipId As Integer, ByRef CycleId As Integer, ByVal Earning As Integer, ByVal Deduction As Integer) As String
@@ -87,15 +99,22 @@ Public Class PayrollTests
 
         Answer = Admin.Post(Page, Admin.Open(Page).Body, "", "", False, "btnBack=Back")
         Assert.EndsWith("/Payroll/Payslips.aspx?Id=" & URLEncodeDecode.Encode("Name=Dec 2026&Id=" & CycleId & "&Year=2026") & "&Location=3", Answer.Location)
+        ' A payslip that is gone opens with no rows.
+        Scalar("DELETE FROM payslips WHERE id = @p0", PayslipId)
+        Assert.Equal(200, Admin.Open(Page).Status)
     End Sub
 
     <Fact>
     Public Sub PayslipsOfAFrozenCycleOrWithoutEditPayslipsCannotBeEdited()
-        Dim PayslipId, CycleId As Integer
-        Dim Page As String = PayslipPage(PayslipId, CycleId, AddPayComponent(Unique("E"), "Earning"), AddPayComponent(Unique("D"), "Deduction"))
+        Dim PayslipId, CycleId As Integer, EarningId As Integer = AddPayComponent(Unique("E"), "Earning")
+        Dim Page As String = PayslipPage(PayslipId, CycleId, EarningId, AddPayComponent(Unique("D"), "Deduction"))
         Assert.Contains(">Edit</a>", Site.SignIn("admin").Open(Page).Body)
-        Assert.DoesNotContain(">Edit</a>", Site.SignIn(AddUser("ViewPayComponents")).Open(Page).Body)
+        Dim Viewer As Site = Site.SignIn(AddUser("ViewPayComponents"))
+        Assert.DoesNotContain(">Edit</a>", Viewer.Open(Page).Body)
+        Assert.Contains("No Permission.", Viewer.Submit(Page, "Dg_List", "Update", "Hdn_Id=" & EarningId, "txt_FinalValue=5").Body)
         Scalar("UPDATE paycycles SET status = 'Freezed' WHERE id = @p0", CycleId)
         Assert.DoesNotContain(">Edit</a>", Site.SignIn("admin").Open(Page).Body)
+        Assert.Contains("No Permission.", Site.SignIn("admin").Submit(Page, "Dg_List", "Update", "Hdn_Id=" & EarningId, "txt_FinalValue=5").Body)
+        Assert.Equal("1000|900", Scalar("SELECT grosssalary || '|' || netsalary FROM payslips WHERE id = @p0", PayslipId))
     End Sub
 End Class
