@@ -31,12 +31,16 @@ Public Class ess_payslipsdetails
             PayComponentManagement.GetPayComponents(dtPayComponents, Err, " asc")
 
             PayCycleManagement.GetPayslipDetailsbyId(Id, PayCycleId, dtPayCycleEmployees, dtPayCycleEmployeesPayComponents, EmployeeCode, Err)
+            If Err.Message <> "" Then
+                ltlRows.Text = "<tr><td>" & Err.Message & "</td></tr>"
+                Exit Sub
+            End If
             Dim RowtoDisplay As String
             For Each row In dtPayComponents.Rows
                 Dim PayComponentvalue As String = IIf(IsDBNull(dtPayCycleEmployees.Rows(0)(row("Id").ToString)), "0", dtPayCycleEmployees.Rows(0)(row("Id").ToString))
                 If PayComponentvalue <> "" And PayComponentvalue <> "0" Then
                     Dim ValueSecondPart As String = ""
-                    If PayComponentvalue.Contains("|") AndAlso PayComponentvalue.Split("|")(1) <> "" And PayComponentvalue.Split("|")(1).Trim <> " " Then
+                    If PayComponentvalue.Contains("|") AndAlso PayComponentvalue.Split("|")(1) <> "" And PayComponentvalue.Split("|")(1).Trim <> "" Then
                         ValueSecondPart = " (" + PayComponentvalue.Split("|")(1) + ")"
                     End If
                     RowtoDisplay = "<tr>"
