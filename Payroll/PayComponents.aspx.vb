@@ -69,23 +69,23 @@ Partial Class Payroll_PayComponents
 
     Private Sub PopulateDatagrid()
         Dim ErrorObj As New eBioServerLibrary.Data.Common.ErrorObj
-        Dim LocationsTable As New DataTable
+        Dim PayComponentsTable As New DataTable
 
-        eBioServerLibrary.Manage.PayComponentManagement.GetPayComponents(LocationsTable, ErrorObj, " asc")
+        eBioServerLibrary.Manage.PayComponentManagement.GetPayComponents(PayComponentsTable, ErrorObj, " asc")
 
         If ErrorObj.Message <> "" Then
             lblError.Text = ErrorObj.Message
         Else
-            Dg_List.DataSource = LocationsTable
+            Dg_List.DataSource = PayComponentsTable
             Dg_List.DataBind()
         End If
     End Sub
 
     Sub InsertRecord(ByVal sender As Object, ByVal e As Obout.Grid.GridRecordEventArgs)
-        AddOrUpdateLocationDetails(e)
+        AddOrUpdatePayComponentDetails(e)
     End Sub
 
-    Sub AddOrUpdateLocationDetails(ByVal e As Obout.Grid.GridRecordEventArgs)
+    Sub AddOrUpdatePayComponentDetails(ByVal e As Obout.Grid.GridRecordEventArgs)
 
         Dim PayComponent As New eBioServerLibrary.Data.Master.PayComponent
         Dim ErrorObj As New eBioServerLibrary.Data.Common.ErrorObj
