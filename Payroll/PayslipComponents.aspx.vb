@@ -15,11 +15,8 @@ Partial Class Payroll_PayslipComponets
         CheckPermission()
 
         If IsPostBack = False Then
-            Dim LinkedSubCompanyId As String = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "PayCycleId")
-            Dim LinkedSubCompanyName As String
-            Dim Year = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "Year")
-            Dim location = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "Location")
-            Dim LinkedSubCompanyLocationId As String = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "Id")
+            Dim PayCycleId As String = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "PayCycleId")
+            Dim PayslipId As String = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "Id")
 
 
             Dim ObjError As New eBioServerLibrary.Data.Common.ErrorObj
@@ -30,7 +27,7 @@ Partial Class Payroll_PayslipComponets
             Dim PayCycleStatus = ""
 
             eBioServerLibrary.Manage.PayComponentManagement.GetPayComponents(dt, ObjError, " asc")
-            eBioServerLibrary.Manage.PayCycleManagement.GetPayslipDetailsbyId(LinkedSubCompanyLocationId, LinkedSubCompanyId, dtEffectiveComp, dtOriginalComp, PayCycleStatus, ObjError)
+            eBioServerLibrary.Manage.PayCycleManagement.GetPayslipDetailsbyId(PayslipId, PayCycleId, dtEffectiveComp, dtOriginalComp, PayCycleStatus, ObjError)
 
             dt.Columns.Add("OriginalValue", GetType(System.String))
             dt.Columns.Add("FinalValue", GetType(System.String))
@@ -58,13 +55,13 @@ Partial Class Payroll_PayslipComponets
 
             Next
             If PayCycleStatus = "Freezed" Then
-                Dim PE As Integer
-                For PE = 0 To Dg_List.Columns.Count - 1
+                Dim Index As Integer
+                For Index = 0 To Dg_List.Columns.Count - 1
 
-                    If Dg_List.Columns(PE).HeaderText = "Edit" Then
+                    If Dg_List.Columns(Index).HeaderText = "Edit" Then
 
-                        Dg_List.Columns(PE).HeaderText = ""
-                        Dg_List.Columns(PE).Visible = False
+                        Dg_List.Columns(Index).HeaderText = ""
+                        Dg_List.Columns(Index).Visible = False
                         Exit For
                     End If
                 Next
@@ -98,11 +95,11 @@ Partial Class Payroll_PayslipComponets
 #End Region
 
     Protected Sub btnBack_Click(sender As Object, e As EventArgs) Handles btnBack.Click
-        Dim LinkedSubCompanyId As String = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "PayCycleId")
+        Dim PayCycleId As String = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "PayCycleId")
         Dim Year = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "Year")
         Dim location = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "Location")
         Dim PayCycleName As String = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "PayCycleName")
-        Dim returnURL = eBioServerLibrary.Utilities.URLEncodeDecode.Encode("Name=" & PayCycleName & "&Id=" & LinkedSubCompanyId & "&Year=" & Year)
+        Dim returnURL = eBioServerLibrary.Utilities.URLEncodeDecode.Encode("Name=" & PayCycleName & "&Id=" & PayCycleId & "&Year=" & Year)
 
         Response.Redirect("Payslips.aspx?Id=" & returnURL & "&Location=" & location)
     End Sub
@@ -126,16 +123,16 @@ Partial Class Payroll_PayslipComponets
             Return
 
         End Try
-        Dim LinkedSubCompanyLocationId As String = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "Id")
-        Dim LinkedSubCompanyId As String = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "PayCycleId")
+        Dim PayslipId As String = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "Id")
+        Dim PayCycleId As String = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString.Item("Id")), "PayCycleId")
         Dim PayCycleStatus = ""
-        eBioServerLibrary.Manage.PayCycleManagement.GetPayslipDetailsbyId(LinkedSubCompanyLocationId, LinkedSubCompanyId, New DataTable, New DataTable, PayCycleStatus, New eBioServerLibrary.Data.Common.ErrorObj)
+        eBioServerLibrary.Manage.PayCycleManagement.GetPayslipDetailsbyId(PayslipId, PayCycleId, New DataTable, New DataTable, PayCycleStatus, New eBioServerLibrary.Data.Common.ErrorObj)
         If PayCycleStatus = "Freezed" OrElse Not CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).PermissionList.Contains("EditPayslips") Then
             e.Record("Error") = "No Permission."
             Return
         End If
 
-        ErrorMessage = eBioServerLibrary.Manage.PayCycleManagement.UpdatePayslipComponent(LinkedSubCompanyLocationId, Id, FinalValue, remarks)
+        ErrorMessage = eBioServerLibrary.Manage.PayCycleManagement.UpdatePayslipComponent(PayslipId, Id, FinalValue, remarks)
 
         If ErrorMessage <> "" Then
             e.Record("Error") = ErrorMessage
