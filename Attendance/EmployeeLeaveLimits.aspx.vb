@@ -76,17 +76,15 @@ Partial Class Attendance_EmployeeLeaveLimits
     Private Sub PopulateDatagrid()
         Dim EmployeeId As String = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString("Id")), "EmployeeId")
 
-        Dim tmpStr As String
-        Dim ds As DataView
+        Dim LeaveLimitsView As DataView
         Dim myError As New Data.Common.ErrorObj
-        ds = New DataView()
-        tmpStr = CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).Location
-        Manage.EmployeeManagement.GetEmployeeLeaveLimits(ds, EmployeeId, ddlYears.SelectedValue, myError, " asc")
-        If Not ds.Table Is Nothing Then
+        LeaveLimitsView = New DataView()
+        Manage.EmployeeManagement.GetEmployeeLeaveLimits(LeaveLimitsView, EmployeeId, ddlYears.SelectedValue, myError, " asc")
+        If Not LeaveLimitsView.Table Is Nothing Then
 
             If myError.Message = "" Then
 
-                Dg_Employee.DataSource = ds.ToTable
+                Dg_Employee.DataSource = LeaveLimitsView.ToTable
                 Dg_Employee.DataBind()
 
             End If
@@ -101,22 +99,22 @@ Partial Class Attendance_EmployeeLeaveLimits
     Public Sub UpdateEmployeeLeaveLimit(ByVal e As Obout.Grid.GridRecordEventArgs)
         Dim msg As String
         Dim EmployeeId As String = eBioServerLibrary.Utilities.URLEncodeDecode.GetQueryString(eBioServerLibrary.Utilities.URLEncodeDecode.Decode(Request.QueryString("Id")), "EmployeeId")
-        Dim tmp As New Data.Master.EmployeeLeaveLimit
+        Dim LeaveLimit As New Data.Master.EmployeeLeaveLimit
         Dim myError As New Data.Common.ErrorObj
 
-        tmp.EmployeeId = EmployeeId
-        tmp.Id = Hdn_Id.Value
-        tmp.LeaveTypeId = Hdn_LeaveTypeId.Value
-        tmp.AllowedLimit = txt_AllowedLimit.Text.Replace("'", "")
-        tmp.Year = ddlYears.SelectedValue
+        LeaveLimit.EmployeeId = EmployeeId
+        LeaveLimit.Id = Hdn_Id.Value
+        LeaveLimit.LeaveTypeId = Hdn_LeaveTypeId.Value
+        LeaveLimit.AllowedLimit = txt_AllowedLimit.Text.Replace("'", "")
+        LeaveLimit.Year = ddlYears.SelectedValue
         msg = "Updated"
         If Not CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).PermissionList.Contains("EditLeaveLimits") OrElse Not Manage.EmployeeManagement.IsEmployeeInLocations(EmployeeId, CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).Location) Then
             e.Record("Error") = "No Permission."
-        ElseIf tmp.AllowedLimit.Contains(".") AndAlso tmp.AllowedLimit.Split(".")(1) <> "5" Then
+        ElseIf LeaveLimit.AllowedLimit.Contains(".") AndAlso LeaveLimit.AllowedLimit.Split(".")(1) <> "5" Then
             e.Record("Error") = "Invalid Leave Limit Value"
         Else
 
-            Manage.EmployeeManagement.UpdateEmployeeLeaveLimit(tmp, myError)
+            Manage.EmployeeManagement.UpdateEmployeeLeaveLimit(LeaveLimit, myError)
 
             If myError.Message <> "" Then
                 e.Record("Error") = myError.Message

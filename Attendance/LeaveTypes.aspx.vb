@@ -65,17 +65,15 @@ Partial Class Attendance_LeaveTypes
         End If
     End Sub
     Private Sub PopulateDatagrid()
-        Dim tmpStr As String
-        Dim ds As DataView
+        Dim LeaveTypesView As DataView
         Dim myError As New Data.Common.ErrorObj
-        ds = New DataView()
-        tmpStr = CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).Location
-        Manage.LeaveTypeManagement.GetLeaveTypes(ds, myError, " asc")
-        If Not ds.Table Is Nothing Then
+        LeaveTypesView = New DataView()
+        Manage.LeaveTypeManagement.GetLeaveTypes(LeaveTypesView, myError, " asc")
+        If Not LeaveTypesView.Table Is Nothing Then
 
             If myError.Message = "" Then
 
-                Dg_List.DataSource = ds.ToTable
+                Dg_List.DataSource = LeaveTypesView.ToTable
                 Dg_List.DataBind()
 
             End If
@@ -89,23 +87,23 @@ Partial Class Attendance_LeaveTypes
         AddOrUpdateLeaveTypeDetails(e)
     End Sub
     Public Sub AddOrUpdateLeaveTypeDetails(ByVal e As Obout.Grid.GridRecordEventArgs)
-        Dim tmp As New Data.Master.LeaveType
+        Dim LeaveType As New Data.Master.LeaveType
         Dim myError As New Data.Common.ErrorObj
         Dim msg As String
-        tmp.Id = Hdn_Id.Value
-        tmp.Code = Trim(txt_Code.Text).Replace("'", "")
-        tmp.Name = Trim(txt_Name.Text).Replace("'", "")
-        tmp.YearlyLimit = Trim(txt_YearlyLimit.Text).Replace("'", "")
+        LeaveType.Id = Hdn_Id.Value
+        LeaveType.Code = Trim(txt_Code.Text).Replace("'", "")
+        LeaveType.Name = Trim(txt_Name.Text).Replace("'", "")
+        LeaveType.YearlyLimit = Trim(txt_YearlyLimit.Text).Replace("'", "")
 
         msg = "Updated"
-        If tmp.Id = 0 Then
+        If LeaveType.Id = 0 Then
             msg = "Added"
         End If
         If Not CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).PermissionList.Contains("EditLeaveTypes") Then
             e.Record("Error") = "No Permission."
             Exit Sub
         End If
-        Manage.LeaveTypeManagement.AddUpdateLeaveType(tmp, myError)
+        Manage.LeaveTypeManagement.AddUpdateLeaveType(LeaveType, myError)
 
         If myError.Message <> "" Then
             e.Record("Error") = myError.Message
