@@ -61,9 +61,9 @@ Partial Public Class Attendance_AttendanceRegister
 
 
             If Not Request.QueryString("Location") Is Nothing Then
-                drpLocation.SelectedValue = CStr(Request.QueryString("Location"))
+                drpLocation.SelectedValue = Request.QueryString("Location")
             Else
-                drpLocation.SelectedValue = CStr(0)
+                drpLocation.SelectedValue = "0"
             End If
 
 
@@ -91,17 +91,17 @@ Partial Public Class Attendance_AttendanceRegister
                 CurrentYear = CInt(Request.QueryString("Year"))
             End If
             If Not Request.QueryString("Month") Is Nothing Then
-                CurrentMonth = CStr(Request.QueryString("Month"))
+                CurrentMonth = Request.QueryString("Month")
             End If
 
             If Not Request.QueryString("Day") Is Nothing Then
-                CurrentDay = CStr(Request.QueryString("Day"))
+                CurrentDay = Request.QueryString("Day")
             End If
 
 
             ddlYears.SelectedValue = CStr(CurrentYear)
-            ddlMonths.SelectedValue = CStr(CurrentMonth)
-            ddlDays.SelectedValue = CStr(CurrentDay)
+            ddlMonths.SelectedValue = CurrentMonth
+            ddlDays.SelectedValue = CurrentDay
         End If
         PopulateDatagrid()
 
@@ -225,19 +225,19 @@ Partial Public Class Attendance_AttendanceRegister
 
         EmployeeId = Hdn_EmployeeId.Value
 
-        Dim IsEdit As String
+        Dim Msg As String
 
-        IsEdit = "Updated"
+        Msg = "Updated"
 
         If Not CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).PermissionList.Contains("EditAttendanceRegister") OrElse Not eBioServerLibrary.Manage.EmployeeManagement.IsEmployeeInLocations(EmployeeId, CType(Session("LoginUser"), eBioServerLibrary.Data.Admin.User).Location) Then
-            CType(e.Record, Hashtable)("Error") = "No Permission."
+            e.Record("Error") = "No Permission."
             Exit Sub
         End If
         eBioServerLibrary.Manage.AttendanceManagement.UpdateAttendanceRegister(ddlYears.SelectedValue & "-" & ddlMonths.SelectedValue & "-" & ddlDays.SelectedValue, EmployeeId, txt_ApprovedDuration.Text, txt_ApprovedOverTime.Text, objErrObj)
         If Not objErrObj.Message = "" Then
-            CType(e.Record, Hashtable)("Error") = CStr(objErrObj.Message)
+            e.Record("Error") = objErrObj.Message
         Else
-            CType(e.Record, Hashtable)("Error") = "Attendance Register " & IsEdit & " Successfully."
+            e.Record("Error") = "Attendance Register " & Msg & " Successfully."
         End If
 
     End Sub
@@ -256,7 +256,7 @@ Partial Public Class Attendance_AttendanceRegister
             Exit Sub
         End Try
 
-        url = "AttendanceRegister.aspx?Location=" & CStr(drpLocation.SelectedValue) & "&Year=" & CStr(ddlYears.SelectedValue) & "&Month=" & CStr(ddlMonths.SelectedValue) & "&Day=" & CStr(ddlDays.SelectedValue)
+        url = "AttendanceRegister.aspx?Location=" & drpLocation.SelectedValue & "&Year=" & ddlYears.SelectedValue & "&Month=" & ddlMonths.SelectedValue & "&Day=" & ddlDays.SelectedValue
         url = url.Replace("?", "{")
         url = url.Replace("&", "}")
         url = url.Replace("=", "[")
