@@ -84,12 +84,12 @@ Public Class ess_Dashboard
 
         Dim DayDate As Date = CurrentDate
         While DayDate < CurrentDateTO
-            Dim ImgPresent, ImgAbsent, ImgLeave, ImgSal, ImgCompOff As String
+            Dim ImgPresent, ImgAbsent, ImgLeave, ImgLateOrEarly, ImgCompOff As String
             ImgPresent = "<span class='badge bg-primary'>Present</span>"
             ImgAbsent = "<span class='badge bg-danger'>Absent</span>"
             ImgLeave = "<span class='badge bg-info'>Leave</span>"
             ImgCompOff = "<span class='badge bg-info'>CompOff</span>"
-            ImgSal = "<span class='badge bg-warning'>Late/Early</span>"
+            ImgLateOrEarly = "<span class='badge bg-warning'>Late/Early</span>"
             Dim ImgWly = "<span class='badge bg-secondary'>Weekly Off</span>"
             Dim ImgHly = "<span class='badge bg-secondary'>Holiday</span>"
             Dim dr As DataRow
@@ -121,7 +121,7 @@ Public Class ess_Dashboard
                     End If
                 End If
                 If dr("LateBy") = "0" And dr("EarlyBy") = "0" Then
-                    ImgSal = ""
+                    ImgLateOrEarly = ""
                 Else
                     lateOrEarly = lateOrEarly + 1
                 End If
@@ -163,7 +163,7 @@ Public Class ess_Dashboard
                 ImgAbsent = ""
                 ImgLeave = ""
                 ImgCompOff = ""
-                ImgSal = ""
+                ImgLateOrEarly = ""
                 ImgWly = ""
                 ImgHly = ""
 
@@ -173,7 +173,7 @@ Public Class ess_Dashboard
             ltlAttendanceSummarry.Text &= "<td>" + dr("InTime").ToString + "&minus;" + dr("OutTime").ToString + "</td>"
             ltlAttendanceSummarry.Text &= "<td>" + CStr(CDbl(dr("Duration")) + CDbl(dr("Overtime"))) + "&nbsp;MIns</td>"
 
-            ltlAttendanceSummarry.Text &= "<td>" + ImgPresent + ImgAbsent + ImgLeave + ImgCompOff + ImgSal + ImgWly + ImgHly + "</td>"
+            ltlAttendanceSummarry.Text &= "<td>" + ImgPresent + ImgAbsent + ImgLeave + ImgCompOff + ImgLateOrEarly + ImgWly + ImgHly + "</td>"
 
 
             ltlAttendanceSummarry.Text &= "</tr>"

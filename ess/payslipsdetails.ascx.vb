@@ -27,10 +27,10 @@ Public Class ess_payslipsdetails
             dtPayComponents = New DataTable
             dtPayCycleEmployees = New DataTable
             dtPayCycleEmployeesPayComponents = New DataTable
-            Dim EmployeeCode As String = ""
+            Dim PayCycleStatus As String = ""
             PayComponentManagement.GetPayComponents(dtPayComponents, Err, " asc")
 
-            PayCycleManagement.GetPayslipDetailsbyId(Id, PayCycleId, dtPayCycleEmployees, dtPayCycleEmployeesPayComponents, EmployeeCode, Err)
+            PayCycleManagement.GetPayslipDetailsbyId(Id, PayCycleId, dtPayCycleEmployees, dtPayCycleEmployeesPayComponents, PayCycleStatus, Err)
             If Err.Message <> "" Then
                 ltlRows.Text = "<tr><td>" & Err.Message & "</td></tr>"
                 Exit Sub
