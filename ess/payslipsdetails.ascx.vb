@@ -40,7 +40,7 @@ Public Class ess_payslipsdetails
                 Dim PayComponentvalue As String = IIf(IsDBNull(dtPayCycleEmployees.Rows(0)(row("Id").ToString)), "0", dtPayCycleEmployees.Rows(0)(row("Id").ToString))
                 If PayComponentvalue <> "" And PayComponentvalue <> "0" Then
                     Dim ValueSecondPart As String = ""
-                    If PayComponentvalue.Contains("|") AndAlso PayComponentvalue.Split("|")(1) <> "" And PayComponentvalue.Split("|")(1).Trim <> "" Then
+                    If PayComponentvalue.Contains("|") AndAlso PayComponentvalue.Split("|")(1).Trim <> "" Then
                         ValueSecondPart = " (" + PayComponentvalue.Split("|")(1) + ")"
                     End If
                     RowtoDisplay = "<tr>"
